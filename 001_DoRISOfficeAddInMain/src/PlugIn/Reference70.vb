@@ -1,0 +1,15 @@
+Option Strict Off
+Option Explicit On
+
+Imports System
+Imports System.Web.Services
+Imports System.Web.Services.Protocols
+Imports System.Xml.Serialization
+
+Namespace PlugIn
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.33440")>  _
+    Public Delegate Sub uploadFileCompletedEventHandler(ByVal sender As Object, ByVal e As uploadFileCompletedEventArgs)
+    
+End Namespace
