@@ -104,8 +104,7 @@ Public Class Connect
 
 
     Public Sub New()
-
-
+        init()
     End Sub
 
     Private Sub init()
@@ -273,6 +272,26 @@ Public Class Connect
             Return False
         End If
         Return True
+    End Function
+    ''' <summary>
+    ''' The steps of a document action: the settings and their checks, the licence (for the process
+    ''' document type too where the action makes a process file), then the action itself; the
+    ''' settings dialog opens when the action fails.
+    ''' </summary>
+    Protected Function runAction(ByVal withProcessFile As Boolean, ByVal action As Func(Of Boolean)) As Boolean
+        Try
+            If Not loadSettings(True, True) Then Return False
+            If Not plausi(DocumentTypeDD) Then Return False
+            If withProcessFile AndAlso Not plausi(DocumentTypeDV) Then Return False
+            If Not action() Then
+                showFrmProp()
+                Return False
+            End If
+            Return True
+        Catch ex As Exception
+            MsgBox(My.Resources.Resource1.msgerrorline & " " & Erl() & ": " & ex.Message, MsgBoxStyle.Information, header)
+            Return False
+        End Try
     End Function
     Private Sub signOut()
 

@@ -230,6 +230,45 @@ Public Class Ribbon1
     End Function
 
     ''' <summary>
+    ''' The action of every control. Ribbon buttons act on the mail that getMailItem picks, the
+    ''' mail context menu on the explorer's selected mail, and the attachment context menu on that
+    ''' mail's selected attachment.
+    ''' </summary>
+    Public Sub onAction(control As Office.IRibbonControl)
+
+        If control.Id = "DoRISHome" Then
+            Connect.ShowDoRISHome()
+        ElseIf control.Id = "DoRISCopyDocumentToClipboard" Then
+            Connect.copyDocumentToClipboard(getMailItem())
+        ElseIf control.Id = "DoRISCopyDocumentToClipboardContextMenuMailItem" Then
+            Connect.copyDocumentToClipboard(getMailItemContextMenuMailItem())
+        ElseIf control.Id = "DoRISCopyDocumentToClipboardContextMenuAttachments" Then
+            Connect.copyDocumentToClipboard(getMailItem(), getMailItemContextMenuAttachments())
+        ElseIf control.Id = "DoRISNewDocument" Then
+            Connect.newDocument(getMailItem())
+        ElseIf control.Id = "DoRISNewDocumentContextMenuMailItem" Then
+            Connect.newDocument(getMailItemContextMenuMailItem())
+        ElseIf control.Id = "DoRISNewDocumentContextMenuAttachments" Then
+            Connect.newDocument(getMailItem(), getMailItemContextMenuAttachments())
+        ElseIf control.Id = "DorisNewProcess" Then
+            Connect.newProcessFile(getMailItem())
+        ElseIf control.Id = "DorisNewProcessContextMenuMailItem" Then
+            Connect.newProcessFile(getMailItemContextMenuMailItem())
+        ElseIf control.Id = "DorisNewProcessContextMenuAttachments" Then
+            Connect.newProcessFile(getMailItem(), getMailItemContextMenuAttachments())
+        ElseIf control.Id = "DorisAddProcess" Then
+            Connect.addNewDocumentToProcess(getMailItem())
+        ElseIf control.Id = "DorisAddProcessContextMenuMailItem" Then
+            Connect.addNewDocumentToProcess(getMailItemContextMenuMailItem())
+        ElseIf control.Id = "DorisAddProcessContextMenuAttachments" Then
+            Connect.addNewDocumentToProcess(getMailItem(), getMailItemContextMenuAttachments())
+        ElseIf control.Id = "DoRISSettings" Then
+            Connect.ShowDoRISSettings()
+        End If
+
+    End Sub
+
+    ''' <summary>
     ''' Returns Nothing unless exactly one MailItem is selected. It also returns Nothing when
     ''' the explorer folder's default type is not mail, or when any COM call throws.
     ''' </summary>
