@@ -7,14 +7,13 @@ Namespace Microsoft.Office.Interop
     ''' was never saved. Content holds changes not yet saved; Save writes them to the file.
     ''' </summary>
     Public MustInherit Class FileDocument
-        Protected IsSaved As Boolean = True
-
         Public Sub New(fullName As String)
             Me.FullName = fullName
         End Sub
 
         Public ReadOnly Property FullName As String
         Public Property Content As Byte()
+        Public Property Saved As Boolean = True
 
         Public ReadOnly Property Path As String
             Get
@@ -34,7 +33,7 @@ Namespace Microsoft.Office.Interop
             If Path = "" Then Throw New InvalidOperationException("Das Dokument hat noch keinen Speicherort.")
             If Content IsNot Nothing Then IO.File.WriteAllBytes(FullName, Content)
             Content = Nothing
-            IsSaved = True
+            Saved = True
         End Sub
     End Class
 
@@ -49,15 +48,6 @@ Namespace Microsoft.Office.Interop
             Public Sub New(fullName As String)
                 MyBase.New(fullName)
             End Sub
-
-            Public Property Saved As Boolean
-                Get
-                    Return IsSaved
-                End Get
-                Set(value As Boolean)
-                    IsSaved = value
-                End Set
-            End Property
         End Class
     End Namespace
 
@@ -72,15 +62,6 @@ Namespace Microsoft.Office.Interop
             Public Sub New(fullName As String)
                 MyBase.New(fullName)
             End Sub
-
-            Public Property Saved As Boolean
-                Get
-                    Return IsSaved
-                End Get
-                Set(value As Boolean)
-                    IsSaved = value
-                End Set
-            End Property
         End Class
     End Namespace
 
@@ -96,12 +77,12 @@ Namespace Microsoft.Office.Interop
                 MyBase.New(fullName)
             End Sub
 
-            Public Property Saved As Microsoft.Office.Core.MsoTriState
+            Public Shadows Property Saved As Microsoft.Office.Core.MsoTriState
                 Get
-                    Return If(IsSaved, Microsoft.Office.Core.MsoTriState.msoTrue, Microsoft.Office.Core.MsoTriState.msoFalse)
+                    Return If(MyBase.Saved, Microsoft.Office.Core.MsoTriState.msoTrue, Microsoft.Office.Core.MsoTriState.msoFalse)
                 End Get
                 Set(value As Microsoft.Office.Core.MsoTriState)
-                    IsSaved = value <> Microsoft.Office.Core.MsoTriState.msoFalse
+                    MyBase.Saved = value <> Microsoft.Office.Core.MsoTriState.msoFalse
                 End Set
             End Property
         End Class

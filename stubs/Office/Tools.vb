@@ -50,11 +50,9 @@ Namespace Microsoft.Office.Tools
         Public Interface IFormRegion
         End Interface
 
+        ''' <summary>No form regions exist here.</summary>
         Public MustInherit Class FormRegionCollectionBase
-            Inherits ObjectModel.ReadOnlyCollection(Of IFormRegion)
-
             Protected Sub New(list As IList(Of IFormRegion))
-                MyBase.New(list)
             End Sub
         End Class
 

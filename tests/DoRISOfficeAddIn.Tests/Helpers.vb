@@ -138,8 +138,9 @@ Public NotInheritable Class ServerFixture
         Dim service As New DoRISOfficeAddInMain.SOAP1.SOAP1Service With {.Url = Server.RootURL & "/services/SOAP1"}
         Dim values() As String = service.getQueryResult(lifeencode("weber" & vbTab & "weber1"), docType, fields, condition, 0, Integer.MaxValue)
         Dim result As New List(Of Dictionary(Of String, String))
-        For i = 0 To values.Length - 1 Step fields.Length
-            result.Add(fields.Select(Function(f, j) (f, values(i + j))).ToDictionary(Function(p) p.f, Function(p) p.Item2))
+        For start = 0 To values.Length - 1 Step fields.Length
+            Dim record As Integer = start
+            result.Add(fields.Select(Function(f, j) (f, values(record + j))).ToDictionary(Function(p) p.f, Function(p) p.Item2))
         Next
         Return result
     End Function
