@@ -5,7 +5,7 @@ Imports System.Security.Cryptography
 Imports System.Text
 
 ''' <summary>An error the client gets as a SOAP fault with this text.</summary>
-Public Class ArchiveFault
+Friend Class ArchiveFault
     Inherits Exception
     Public Sub New(text As String)
         MyBase.New(text)
@@ -13,7 +13,7 @@ Public Class ArchiveFault
 End Class
 
 ''' <summary>A record of a document type, or a user; field names are case-insensitive.</summary>
-Public Class ArchiveRecord
+Friend Class ArchiveRecord
     Public Number As Integer
     Public DocType As String
     Public ReadOnly Fields As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
