@@ -174,3 +174,22 @@ Public Module FindDialog
                End Function
     End Function
 End Module
+
+''' <summary>A folder holding an xdg-open that notes the URL it is asked to open.</summary>
+Public NotInheritable Class Browser
+    Public ReadOnly Folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "bin-" & Guid.NewGuid.ToString("N"))).FullName
+
+    Public Sub New()
+        IO.File.WriteAllText(IO.Path.Combine(Folder, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & Folder & "/opened""" & vbLf)
+        Process.Start("chmod", "+x " & Folder & "/xdg-open").WaitForExit()
+    End Sub
+
+    ''' <summary>The URL opened, once xdg-open has run.</summary>
+    Public Function Opened() As String
+        For i = 1 To 100
+            If IO.File.Exists(Folder & "/opened") Then Exit For
+            Threading.Thread.Sleep(50)
+        Next
+        Return IO.File.ReadAllText(Folder & "/opened").Trim
+    End Function
+End Class

@@ -59,16 +59,10 @@ Public Class OutlookTests
 
     <Fact>
     Public Sub HomeFromTheHostOpensTheStoredUrl()
-        Dim bin As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "bin-" & Guid.NewGuid.ToString("N"))).FullName
-        IO.File.WriteAllText(IO.Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & bin & "/opened""" & vbLf)
-        Process.Start("chmod", "+x " & bin & "/xdg-open").WaitForExit()
+        Dim browser As New Browser
         Store.Reset("UserName", "mueller", "URL", "http://archiv.example/webclient")
-        RunHost(bin, "DoRISHome")
-        For i = 1 To 100
-            If IO.File.Exists(bin & "/opened") Then Exit For
-            Threading.Thread.Sleep(50)
-        Next
-        Assert.Equal("http://archiv.example/webclient", IO.File.ReadAllText(bin & "/opened").Trim)
+        RunHost(browser.Folder, "DoRISHome")
+        Assert.Equal("http://archiv.example/webclient", browser.Opened())
     End Sub
 
     ''' <summary>An Outlook whose explorer shows selection in a folder of folderType, and whose inspector shows inspected.</summary>

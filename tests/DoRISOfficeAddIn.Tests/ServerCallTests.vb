@@ -154,19 +154,13 @@ Public Class ServerCallTests
 
     <Fact>
     Public Sub HomeOpensTheStoredUrlInTheBrowser()
-        Dim bin As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "bin-" & System.Guid.NewGuid.ToString("N"))).FullName
-        IO.File.WriteAllText(IO.Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & bin & "/opened""" & vbLf)
-        Process.Start("chmod", "+x " & bin & "/xdg-open").WaitForExit()
+        Dim browser As New Browser
         Dim path As String = Environment.GetEnvironmentVariable("PATH")
         Try
-            Environment.SetEnvironmentVariable("PATH", bin & ":" & path)
+            Environment.SetEnvironmentVariable("PATH", browser.Folder & ":" & path)
             archive.SignIn()
             Call New Connect().ShowDoRISHome()
-            For i = 1 To 100
-                If IO.File.Exists(bin & "/opened") Then Exit For
-                Threading.Thread.Sleep(50)
-            Next
-            Assert.Equal(archive.Server.RootURL, IO.File.ReadAllText(bin & "/opened").Trim)
+            Assert.Equal(archive.Server.RootURL, browser.Opened())
 
             Store.Reset("UserName", "mueller")
             Using dialogs As New Dialogs
