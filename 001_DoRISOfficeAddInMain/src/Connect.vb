@@ -349,7 +349,7 @@ Public Class Connect_Excel
             If Not loadSettings(True, True) Then Return False
 
 26:
-            If Not plausi(DocumentTypeDD) Or Not plausi(DocumentTypeDV) Then Return False
+            If Not plausi(DocumentTypeDD) OrElse Not plausi(DocumentTypeDV) Then Return False
 
 742:
             If Not webserviceExcel.createNewProcessWithDocument(objExcelApplication.ActiveWorkbook) Then

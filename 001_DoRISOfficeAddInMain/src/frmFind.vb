@@ -193,7 +193,7 @@ Friend Class frmFind
                                         ' Empty values go only into String columns and leave
                                         ' DBNull in DateTime columns.
                                         If vType(j) Is Type.GetType("System.String") Or rows(i + j) <> "" Then
-907:                                        row(wfRows(j)) = rows(i + j)
+907:                                        row(wfRows(j)) = If(vType(j) Is Type.GetType("System.DateTime"), CObj(DateTime.ParseExact(rows(i + j), format, provider)), rows(i + j))
                                         End If
                                     End If
 908:
@@ -201,19 +201,19 @@ Friend Class frmFind
 909:
 910:
 911:                            Dim statii() As String = row("vustatus").ToString.Split(vbLf)
+                            Dim assignee As String
 912:                            For h = 0 To statii.Length - 1
 913:                                If statii(h) = "AK" Then
-914:                                    DoRISSettings.userRefId = row("VUSERID").ToString.Split(vbLf)(h)
-915:                                    If ws.deputiesNames.Contains(DoRISSettings.userRefId) Then
-916:                                        row("VUSERID") = ws.deputiesNames.Item(DoRISSettings.userRefId)
+914:                                    assignee = row("VUSERID").ToString.Split(vbLf)(h)
+915:                                    If ws.deputiesNames.Contains(assignee) Then
+916:                                        row("VUSERID") = ws.deputiesNames.Item(assignee)
 917:
                                         Else
 918:                                        row("VUSERID") = "?"
                                         End If
                                         ' vustatus and VUSERID hold vbLf-separated lists in
-                                        ' parallel; the first "AK" entry picks the user id, which
-                                        ' also becomes DoRISSettings.userRefId for later calls,
-                                        ' and the cell then shows the deputy name or "?".
+                                        ' parallel; the first "AK" entry picks the user id, and
+                                        ' the cell then shows the deputy name or "?".
                                         Exit For
                                     End If
                                 Next

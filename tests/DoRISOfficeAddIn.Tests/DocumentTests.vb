@@ -126,8 +126,7 @@ Public Class DocumentTests
             For Each action In {"copyDocumentToClipboard", "newDocument", "newProcessFile", "addNewDocumentToProcess"}
                 OfficeHost.Host.RunDocument(kind, file, action)
             Next
-            Assert.Equal({Res.msgplausiinvalidlicence}, dialogs.Messages.Distinct)
-            Assert.InRange(dialogs.Messages.Length, 4, 5)
+            Assert.Equal(Enumerable.Repeat(Res.msgplausiinvalidlicence, 4), dialogs.Messages)
         End Using
     End Sub
 End Class

@@ -113,9 +113,6 @@ Public NotInheritable Class ServerFixture
     Public ReadOnly Port As Integer
 
     Public Sub New()
-        ' The add-ins' users work with German dates (dd.MM.yyyy), as the process-file list reads them.
-        Globalization.CultureInfo.DefaultThreadCurrentCulture = New Globalization.CultureInfo("de-DE")
-        Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.DefaultThreadCurrentCulture
         Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         probe.Start()
         Port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port

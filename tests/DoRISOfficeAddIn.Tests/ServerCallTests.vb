@@ -92,6 +92,35 @@ Public Class ServerCallTests
     End Sub
 
     <Fact>
+    Public Sub NextEntryReloadKeepsTheUsersOwnProcessFilesAfterADeputysRow()
+        archive.SignIn()
+        Dim mine As String = "Müllers Akte " & System.Guid.NewGuid.ToString
+        newProcessFile(mine)
+        archive.SignIn("schmidt", "schmidt1")
+        newProcessFile("Schmidts Akte " & System.Guid.NewGuid.ToString)
+        archive.SignIn()
+
+        Dim listed() As String = Nothing
+        Using dialogs As New Dialogs(Function(f)
+                                         Dim grid = Dialogs.Find(Of DataGridView)(f, "dgrfind")
+                                         If Not f.Enabled OrElse grid.Rows.Count = 0 Then Return False
+                                         f.BeginInvoke(Sub()
+                                                           Dim navigator = Dialogs.Find(Of BindingNavigator)(f, "BindingNavigator1")
+                                                           navigator.BindingSource.Position = navigator.BindingSource.Count - 2
+                                                           navigator.MoveNextItem.PerformClick()
+                                                           listed = grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("AKTEINH").Value)).ToArray
+                                                           Dialogs.Find(Of Button)(f, "cmdCancel").PerformClick()
+                                                       End Sub)
+                                         Return True
+                                     End Function)
+            Assert.Null(New Connect().selectProcess())
+            Assert.Empty(dialogs.Messages)
+        End Using
+        Assert.Contains(mine, listed)
+        Assert.Equal("U1", DoRISSettings.userRefId)
+    End Sub
+
+    <Fact>
     Public Sub FindDialogCancelledChoosesNothing()
         archive.SignIn()
         Using dialogs As New Dialogs(Function(f)
