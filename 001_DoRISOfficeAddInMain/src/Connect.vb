@@ -323,6 +323,7 @@ Public Class Connect_Excel
                 showFrmProp()
                 Return False
             End If
+            Return True
         Catch ex As Exception
             MsgBox(My.Resources.Resource1.msgerrorline & " " & Erl() & ": " & ex.Message, MsgBoxStyle.Information, header)
         End Try
@@ -338,6 +339,7 @@ Public Class Connect_Excel
                 showFrmProp()
                 Return False
             End If
+            Return True
         Catch ex As Exception
             MsgBox(My.Resources.Resource1.msgerrorline & " " & Erl() & ": " & ex.Message, MsgBoxStyle.Information, header)
         End Try

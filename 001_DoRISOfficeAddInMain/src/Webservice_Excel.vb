@@ -30,15 +30,15 @@ Friend Class Webservice_Excel
                 Return True
             End If
             ' The upload reads the file on disk, so unsaved changes would be missing. Save errors
-            ' are swallowed. Only a workbook that still has no path afterwards stops the upload; a
-            ' failed save of an already stored workbook sends the older version from disk.
+            ' are swallowed. A workbook that still has no path or unsaved changes afterwards stops
+            ' the upload, so the older version on disk is not sent.
             If activeDocument.Path = "" Or Not activeDocument.Saved Then
                 Try
                     activeDocument.Save()
                 Catch ex As Exception
 
                 End Try
-                If activeDocument.Path = "" Then
+                If activeDocument.Path = "" Or Not activeDocument.Saved Then
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                     Return True
                 End If
@@ -46,7 +46,7 @@ Friend Class Webservice_Excel
 
             ' A workbook opened from a web location has a URL as its path, not a local file that
             ' can be read or copied.
-            If Left(activeDocument.Path, 5) = "http:" Then
+            If LCase(Left(activeDocument.Path, 4)) = "http" Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                 Return True
             End If
@@ -68,7 +68,7 @@ Friend Class Webservice_Excel
             Return True
         Catch ex As Exception
 
-            Dim startLine As Integer = Erl()
+            Dim startLine As Integer = startTag
 
 
             startTag = 55
@@ -108,13 +108,13 @@ Friend Class Webservice_Excel
                 Catch ex As Exception
 
                 End Try
-                If activeDocument.Path = "" Then
+                If activeDocument.Path = "" Or Not activeDocument.Saved Then
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                     Return True
                 End If
             End If
 
-            If Left(activeDocument.Path, 5) = "http:" Then
+            If LCase(Left(activeDocument.Path, 4)) = "http" Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                 Return True
             End If
@@ -191,7 +191,7 @@ Friend Class Webservice_Excel
             Return True
         Catch ex As Exception
 
-            Dim startLine As Integer = Erl()
+            Dim startLine As Integer = startTag
 
 
             startTag = 55
@@ -239,7 +239,7 @@ Friend Class Webservice_Excel
                 Catch ex As Exception
 
                 End Try
-                If activeDocument.Path = "" Then
+                If activeDocument.Path = "" Or Not activeDocument.Saved Then
 
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                     Return True
@@ -247,7 +247,7 @@ Friend Class Webservice_Excel
 
             End If
 
-            If Left(activeDocument.Path, 5) = "http:" Then
+            If LCase(Left(activeDocument.Path, 4)) = "http" Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                 Return True
 
@@ -310,7 +310,7 @@ Friend Class Webservice_Excel
             Return True
         Catch ex As Exception
 
-            Dim startLine As Integer = Erl()
+            Dim startLine As Integer = startTag
 
 
             startTag = 955
@@ -355,13 +355,13 @@ Friend Class Webservice_Excel
                 Catch ex As Exception
 
                 End Try
-                If activeDocument.Path = "" Then
+                If activeDocument.Path = "" Or Not activeDocument.Saved Then
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                     Return True
                 End If
 
             End If
-            If Left(activeDocument.Path, 5) = "http:" Then
+            If LCase(Left(activeDocument.Path, 4)) = "http" Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                 Return True
 
@@ -478,7 +478,7 @@ Friend Class Webservice_Excel
             Return True
         Catch ex As Exception
 
-            Dim startLine As Integer = Erl()
+            Dim startLine As Integer = startTag
 
 
             startTag = 955

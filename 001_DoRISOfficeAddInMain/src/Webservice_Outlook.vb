@@ -464,13 +464,16 @@ Friend Class Webservice_Outlook
     End Sub
 
     ''' <summary>
-    ''' Path.GetTempFileName creates an empty .tmp file and returns its path. If that fails, the
-    ''' method returns an empty string, and the caller's later save then fails into its own Catch.
+    ''' Path.GetTempFileName creates an empty .tmp file and returns its path; the file is deleted
+    ''' again, as the callers save under that name with their own extension. If creating it
+    ''' fails, the method returns an empty string, and the caller's later save then fails into its
+    ''' own Catch.
     ''' </summary>
     Private Function GetTmpFile() As String
         Dim tmpFile As String = ""
         Try
             tmpFile = System.IO.Path.GetTempFileName()
+            Kill(tmpFile)
         Catch ex As Exception
             MsgBox("Fehler in Zeile 653:" & ex.Message, MsgBoxStyle.Information, header)
         End Try

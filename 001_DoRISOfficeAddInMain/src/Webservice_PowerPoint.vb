@@ -48,22 +48,21 @@ Class Webservice_PowerPoint
             If (activeDocument.Path = "" Or activeDocument.Saved = Microsoft.Office.Core.MsoTriState.msoFalse) Then
 
                 Try
-                    ' A failed or cancelled save is swallowed here. The Path check below is the
-                    ' only test of whether a file now exists.
+                    ' A failed or cancelled save is swallowed here. The check below tests whether
+                    ' a file now exists and holds the changes.
                     activeDocument.Save()
                 Catch ex As Exception
 
                 End Try
-                If activeDocument.Path = "" Then
+                If activeDocument.Path = "" Or activeDocument.Saved = Microsoft.Office.Core.MsoTriState.msoFalse Then
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                     Return True
                 End If
             End If
 
-            ' A presentation opened from an http: location has no local file to copy, so it is
-            ' treated like an unsaved one. The test is case-sensitive and matches only the "http:"
-            ' prefix.
-            If (activeDocument.Path.StartsWith("http:", StringComparison.Ordinal)) Then
+            ' A presentation opened from an http: or https: location has no local file to copy, so
+            ' it is treated like an unsaved one. The test ignores case.
+            If (activeDocument.Path.StartsWith("http", StringComparison.OrdinalIgnoreCase)) Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                 Return True
             End If
@@ -110,13 +109,13 @@ Class Webservice_PowerPoint
                 Catch ex As Exception
 
                 End Try
-                If activeDocument.Path = "" Then
+                If activeDocument.Path = "" Or activeDocument.Saved = Microsoft.Office.Core.MsoTriState.msoFalse Then
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                     Return True
                 End If
             End If
 
-            If (activeDocument.Path.StartsWith("http:", StringComparison.Ordinal)) Then
+            If (activeDocument.Path.StartsWith("http", StringComparison.OrdinalIgnoreCase)) Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                 Return True
             End If
@@ -210,13 +209,13 @@ Class Webservice_PowerPoint
 
                 End Try
 
-                If activeDocument.Path = "" Then
+                If activeDocument.Path = "" Or activeDocument.Saved = Microsoft.Office.Core.MsoTriState.msoFalse Then
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                     Return True
                 End If
             End If
 
-            If (activeDocument.Path.StartsWith("http:", StringComparison.Ordinal)) Then
+            If (activeDocument.Path.StartsWith("http", StringComparison.OrdinalIgnoreCase)) Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                 Return True
             End If
@@ -296,13 +295,13 @@ Class Webservice_PowerPoint
 
                 End Try
 
-                If activeDocument.Path = "" Then
+                If activeDocument.Path = "" Or activeDocument.Saved = Microsoft.Office.Core.MsoTriState.msoFalse Then
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                     Return True
                 End If
             End If
 
-            If (activeDocument.Path.StartsWith("http:", StringComparison.Ordinal)) Then
+            If (activeDocument.Path.StartsWith("http", StringComparison.OrdinalIgnoreCase)) Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, mainModul.header)
                 Return True
             End If

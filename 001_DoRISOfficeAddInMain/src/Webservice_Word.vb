@@ -46,18 +46,17 @@ Class Webservice_Word
                     activeDocument.Save()
                 Catch ex As Exception
                 End Try
-                ' Save on a never-saved document can be cancelled or fail. The exception is
-                ' swallowed, so an empty Path here is what rejects the document.
-                If activeDocument.Path = "" Then
+                ' Save can be cancelled or fail, also on a stored but locked file. The exception is
+                ' swallowed, so an empty Path or unsaved changes here reject the document.
+                If activeDocument.Path = "" Or activeDocument.Saved = False Then
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, header)
                     Return True
                 End If
             End If
 
 
-            ' The match is ordinal and case-sensitive, so only paths starting exactly with "http:"
-            ' are rejected.
-            If activeDocument.Path.StartsWith("http:", StringComparison.Ordinal) Then
+            ' Paths starting with "http:" or "https:", in any case, are web addresses and rejected.
+            If activeDocument.Path.StartsWith("http", StringComparison.OrdinalIgnoreCase) Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, header)
                 Return True
             End If
@@ -110,13 +109,13 @@ Class Webservice_Word
                     activeDocument.Save()
                 Catch ex As Exception
                 End Try
-                If activeDocument.Path = "" Then
+                If activeDocument.Path = "" Or activeDocument.Saved = False Then
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, header)
                     Return True
                 End If
             End If
 
-            If activeDocument.Path.StartsWith("http:", StringComparison.Ordinal) Then
+            If activeDocument.Path.StartsWith("http", StringComparison.OrdinalIgnoreCase) Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, header)
                 Return True
             End If
@@ -221,13 +220,13 @@ Class Webservice_Word
                     activeDocument.Save()
                 Catch ex As Exception
                 End Try
-                If activeDocument.Path = "" Then
+                If activeDocument.Path = "" Or activeDocument.Saved = False Then
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, header)
                     Return True
                 End If
             End If
 
-            If activeDocument.Path.StartsWith("http:", StringComparison.Ordinal) Then
+            If activeDocument.Path.StartsWith("http", StringComparison.OrdinalIgnoreCase) Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, header)
                 Return True
             End If
@@ -316,14 +315,14 @@ Class Webservice_Word
                     activeDocument.Save()
                 Catch ex As Exception
                 End Try
-                If activeDocument.Path = "" Then
+                If activeDocument.Path = "" Or activeDocument.Saved = False Then
                     MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, header)
                     Return True
                 End If
             End If
 
 
-            If activeDocument.Path.StartsWith("http:", StringComparison.Ordinal) Then
+            If activeDocument.Path.StartsWith("http", StringComparison.OrdinalIgnoreCase) Then
                 MsgBox(My.Resources.Resource1.msgfilenotsaved, MsgBoxStyle.Information, header)
                 Return True
             End If

@@ -275,12 +275,13 @@ Friend Class frmFind
     End Sub
 
     Private Sub BindingNavigatorMoveNextItem_Click(sender As System.Object, e As System.EventArgs) Handles BindingNavigatorMoveNextItem.Click
-        ' Reaching the second-to-last row triggers a reload with three more records; the position
-        ' is kept if it still exists, otherwise the last row is shown.
+        ' Reaching the second-to-last row triggers a reload with three more records than the table
+        ' holds, whatever the filter shows; the position is kept if it still exists, otherwise the
+        ' last row is shown.
         If BindingSource1.Position = BindingSource1.Count - 2 Then
             Dim p = BindingSource1.Position
 
-            loadData(0, BindingSource1.Count + 3)
+            loadData(0, table.Rows.Count + 3)
             If (p < BindingSource1.Count) Then
                 BindingSource1.Position = p
             Else

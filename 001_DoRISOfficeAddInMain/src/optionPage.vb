@@ -275,7 +275,7 @@ Public Class optionPage
     Private Sub cmdLoadSettings_Click(sender As Object, e As EventArgs) Handles cmdLoadSettings.Click
         Try
             Me.Enabled = False
-            If (txtUsername.Text <> "" And txtPassword.Text <> "" Or txtURL.Text <> "") Then
+            If (txtUsername.Text <> "" And txtPassword.Text <> "" And txtURL.Text <> "") Then
 
                 If Not DoRISSettings.loadUserSettingsFromDoRIS(txtUsername.Text, txtPassword.Text, txtURL.Text) Then
 
@@ -310,6 +310,7 @@ Public Class optionPage
         Dim frm As frmProxySettings
         frm = New frmProxySettings
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
 
     Private Sub chkSettingsButton_Click(sender As Object, e As EventArgs) Handles chkSettingsButton.Click
@@ -318,6 +319,7 @@ Public Class optionPage
 
     Private Sub chkAnmeldeScreen_CheckedChanged(sender As Object, e As EventArgs) Handles chkAnmeldeScreen.CheckedChanged
         pnlAccount.Enabled = True
+        setDirty()
     End Sub
 #End Region
 End Class

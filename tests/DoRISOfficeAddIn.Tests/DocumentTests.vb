@@ -1,4 +1,4 @@
-Imports Xunit
+﻿Imports Xunit
 Imports Res = DoRISOfficeAddInMain.My.Resources.Resource1
 Imports DoRISOfficeAddInMain
 Imports Microsoft.Office.Interop
@@ -49,8 +49,14 @@ Public Class DocumentTests
             Run(kind, "copyDocumentToClipboard", document)
             Assert.Equal({"Quartal 4.dat", "BAU="}, {Clip.Entry().Name, Convert.ToBase64String(Clip.Entry().Data)})
             Assert.Empty(dialogs.Messages)
+            Assert.Equal({CByte(4), CByte(5)}, IO.File.ReadAllBytes(document.FullName))
+            document.Content = New Byte() {6}
+            document.Saved = False
+            Using IO.File.Open(document.FullName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+                Run(kind, "copyDocumentToClipboard", document)
+            End Using
+            Assert.Equal({Res.msgfilenotsaved}, dialogs.Messages)
         End Using
-        Assert.Equal({CByte(4), CByte(5)}, IO.File.ReadAllBytes(document.FullName))
     End Sub
 
     <Theory, InlineData("excel"), InlineData("word"), InlineData("powerpoint")>

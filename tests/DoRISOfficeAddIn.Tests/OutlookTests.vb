@@ -1,4 +1,4 @@
-Imports Xunit
+﻿Imports Xunit
 Imports Res = DoRISOfficeAddInMain.My.Resources.Resource1
 Imports DoRISOfficeAddInMain
 Imports Outlook = Microsoft.Office.Interop.Outlook
@@ -125,6 +125,8 @@ Public Class OutlookTests
     Public Sub MailAndAttachmentGoToTheClipboard()
         Dim angebot = Mail("angebot.eml")
         Dim service As New Webservice_Outlook
+        Dim tempFiles = Function() IO.Directory.GetFiles(IO.Path.GetTempPath(), "*.tmp")
+        Dim before() As String = tempFiles()
         Using dialogs As New Dialogs
             service.copyDocumentToClipboard(angebot)
             Dim entry = Clip.Entry()
@@ -137,6 +139,7 @@ Public Class OutlookTests
             Assert.Equal(IO.File.ReadAllBytes(IO.Path.Combine(samples, "preisliste.csv")), entry.Data)
             Assert.Empty(dialogs.Messages)
         End Using
+        Assert.Empty(tempFiles().Except(before))
     End Sub
 
     <Fact>

@@ -1,4 +1,4 @@
-Imports Xunit
+﻿Imports Xunit
 Imports Res = DoRISOfficeAddInMain.My.Resources.Resource1
 Imports DoRISOfficeAddInMain
 
@@ -95,19 +95,27 @@ Public Class ServerCallTests
     Public Sub NextEntryReloadKeepsTheUsersOwnProcessFilesAfterADeputysRow()
         archive.SignIn()
         Dim mine As String = "Müllers Akte " & System.Guid.NewGuid.ToString
-        newProcessFile(mine)
+        For i = 1 To 4
+            newProcessFile(mine)
+        Next
         archive.SignIn("schmidt", "schmidt1")
+        newProcessFile("Schmidts Akte " & System.Guid.NewGuid.ToString)
         newProcessFile("Schmidts Akte " & System.Guid.NewGuid.ToString)
         archive.SignIn()
 
         Dim listed() As String = Nothing
+        Dim before As Integer
         Using dialogs As New Dialogs(Function(f)
                                          Dim grid = Dialogs.Find(Of DataGridView)(f, "dgrfind")
                                          If Not f.Enabled OrElse grid.Rows.Count = 0 Then Return False
                                          f.BeginInvoke(Sub()
+                                                           before = grid.Rows.Count
+                                                           Dim filter = Dialogs.Find(Of ComboBox)(f, "cmbFilter")
+                                                           filter.SelectedItem = "Für Bearbeiter Petra Schmidt"
                                                            Dim navigator = Dialogs.Find(Of BindingNavigator)(f, "BindingNavigator1")
                                                            navigator.BindingSource.Position = navigator.BindingSource.Count - 2
                                                            navigator.MoveNextItem.PerformClick()
+                                                           filter.SelectedItem = "Alle anzeigen"
                                                            listed = grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("AKTEINH").Value)).ToArray
                                                            Dialogs.Find(Of Button)(f, "cmdCancel").PerformClick()
                                                        End Sub)
@@ -117,6 +125,7 @@ Public Class ServerCallTests
             Assert.Empty(dialogs.Messages)
         End Using
         Assert.Contains(mine, listed)
+        Assert.Equal(before, listed.Length)
         Assert.Equal("U1", DoRISSettings.userRefId)
     End Sub
 
