@@ -20,7 +20,7 @@ Friend Class Webservice_Excel
         End If
     End Sub
     Friend Function copyDocumentToClipboard(ByVal activeDocument As Microsoft.Office.Interop.Excel.Workbook) As Boolean
-        Dim startTag As Integer
+        Dim lineNumber As Integer
 
 
         Try
@@ -51,7 +51,7 @@ Friend Class Webservice_Excel
                 Return True
             End If
 
-            startTag = 28
+            lineNumber = 28
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
             Dim serializedDocument As String
@@ -61,23 +61,16 @@ Friend Class Webservice_Excel
 
             copyStringToClipboard(serializedDocument)
 
-            startTag = 50
+            lineNumber = 50
             Cursor.Current = System.Windows.Forms.Cursors.Default
 
 
             Return True
         Catch ex As Exception
-
-            Dim startLine As Integer = startTag
-
-
-            startTag = 55
             Cursor.Current = System.Windows.Forms.Cursors.Default
-            startTag = 56
-            startTag = 57
 
             MsgBox(My.Resources.Resource1.msgfailurecopydocumenttoclipboard _
-            & vbNewLine & vbNewLine & My.Resources.Resource1.msgfailureline & " " & startLine & vbNewLine & Err.Description, MsgBoxStyle.Critical, mainModul.header)
+            & vbNewLine & vbNewLine & My.Resources.Resource1.msgfailureline & " " & lineNumber & vbNewLine & Err.Description, MsgBoxStyle.Critical, mainModul.header)
 
             Return True
         End Try
@@ -93,7 +86,7 @@ Friend Class Webservice_Excel
         Dim result As String
         Dim shortName As String
         Dim exPnt As Integer
-        Dim startTag As Integer
+        Dim lineNumber As Integer
 
 
         Try
@@ -119,20 +112,20 @@ Friend Class Webservice_Excel
                 Return True
             End If
 
-            startTag = 28
+            lineNumber = 28
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-            startTag = 29
+            lineNumber = 29
             DoRIS.setUser(DoRISSettings.UserName)
 
-            startTag = 30
+            lineNumber = 30
             DoRIS.setPass(DoRISSettings.DecPwd)
-            startTag = 31
+            lineNumber = 31
             DoRIS.RootURL = DoRISSettings.Url
             ' A leftover copy that is still locked stays in place, and the upload continues
             ' anyway.
             Try
-                startTag = 33
+                lineNumber = 33
                 If tmpFileName.Length > 0 Then
                     If System.IO.File.Exists(tmpFileName) Then
                         System.IO.File.Delete(tmpFileName)
@@ -141,7 +134,7 @@ Friend Class Webservice_Excel
             Catch ex As Exception
 
             End Try
-            startTag = 37
+            lineNumber = 37
             ' GetTempPath ends with a separator, so plain concatenation gives a valid path.
             ' Workbooks with the same name share one temp path.
             tmpFileName = System.IO.Path.GetTempPath & activeDocument.Name
@@ -157,11 +150,11 @@ Friend Class Webservice_Excel
             End If
 
 
-            startTag = 45
+            lineNumber = 45
             ' Hashtable.Add throws on a duplicate key. This is safe only because docHash is new on
             ' every call and each key is added once.
             docHash.Add("URHEBNAM", DoRISSettings.UserLongName)
-            startTag = 47
+            lineNumber = 47
             docHash.Add("DOKINH", shortName)
 
 
@@ -171,17 +164,16 @@ Friend Class Webservice_Excel
             docHash.Add("FREIDNAM", DoRISSettings.UserLongName)
             docHash.Add("ACCESS", DoRISSettings.UserName)
 
-            startTag = 49
+            lineNumber = 49
             result = DoRIS.addNewDocumentBrowser(docHash, tmpFileName)
 
-            startTag = 50
+            lineNumber = 50
             ' The cursor is reset before any message box, so the dialog does not show the wait
             ' cursor.
             Cursor.Current = System.Windows.Forms.Cursors.Default
-            startTag = 51
+            lineNumber = 51
             If Len(result) > 0 Then
-                startTag = 52
-                startTag = 53
+                lineNumber = 53
                 MsgBox(My.Resources.Resource1.msgcheckconnection _
                        & vbNewLine & vbNewLine & My.Resources.Resource1.msgcheckconnectionerror _
                        & vbNewLine & result, MsgBoxStyle.Critical, mainModul.header)
@@ -190,17 +182,10 @@ Friend Class Webservice_Excel
 
             Return True
         Catch ex As Exception
-
-            Dim startLine As Integer = startTag
-
-
-            startTag = 55
             Cursor.Current = System.Windows.Forms.Cursors.Default
-            startTag = 56
-            startTag = 57
 
             MsgBox(My.Resources.Resource1.msgfailurenewdocument _
-            & vbNewLine & vbNewLine & My.Resources.Resource1.msgfailureline & " " & startLine & vbNewLine & Err.Description, MsgBoxStyle.Critical, mainModul.header)
+            & vbNewLine & vbNewLine & My.Resources.Resource1.msgfailureline & " " & lineNumber & vbNewLine & Err.Description, MsgBoxStyle.Critical, mainModul.header)
 
             ' Err.Description is filled from the caught exception, so the message shows the
             ' exception text.
@@ -218,7 +203,7 @@ Friend Class Webservice_Excel
         Dim shortName As String
         Dim exPnt As Integer
         Dim row As DataGridViewRow = Nothing
-        Dim startTag As Integer
+        Dim lineNumber As Integer
 
 
         If WFvalues Is Nothing Then
@@ -254,18 +239,18 @@ Friend Class Webservice_Excel
             End If
 
 
-            startTag = 928
+            lineNumber = 928
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-            startTag = 929
+            lineNumber = 929
             DoRIS.setUser(DoRISSettings.UserName)
 
-            startTag = 930
+            lineNumber = 930
             DoRIS.setPass(DoRISSettings.DecPwd)
-            startTag = 931
+            lineNumber = 931
             DoRIS.RootURL = DoRISSettings.Url
             Try
-                startTag = 933
+                lineNumber = 933
                 If tmpFileName.Length > 0 Then
                     If System.IO.File.Exists(tmpFileName) Then
                         System.IO.File.Delete(tmpFileName)
@@ -274,7 +259,7 @@ Friend Class Webservice_Excel
             Catch ex As Exception
 
             End Try
-            startTag = 937
+            lineNumber = 937
             tmpFileName = System.IO.Path.GetTempPath & activeDocument.Name
             FileCopy(activeDocument.FullName, tmpFileName)
             exPnt = activeDocument.Name.LastIndexOf(".")
@@ -285,22 +270,21 @@ Friend Class Webservice_Excel
             End If
 
 
-            startTag = 945
+            lineNumber = 945
             docHash.Add("URHEBNAM", DoRISSettings.UserLongName)
-            startTag = 947
+            lineNumber = 947
             docHash.Add("DOKINH", shortName)
 
-            startTag = 949
+            lineNumber = 949
             ' Unlike newDocument, only URHEBNAM and DOKINH are sent. The process-file link comes
             ' from WFvalues.
             result = DoRIS.addNewDocumentToProcessFile(docHash, tmpFileName, WFvalues)
 
-            startTag = 950
+            lineNumber = 950
             Cursor.Current = System.Windows.Forms.Cursors.Default
-            startTag = 951
+            lineNumber = 951
             If Len(result) > 0 Then
-                startTag = 952
-                startTag = 953
+                lineNumber = 953
                 MsgBox(My.Resources.Resource1.msgcheckconnection _
                        & vbNewLine & vbNewLine & My.Resources.Resource1.msgcheckconnectionerror _
                        & vbNewLine & result, MsgBoxStyle.Critical, mainModul.header)
@@ -309,17 +293,10 @@ Friend Class Webservice_Excel
 
             Return True
         Catch ex As Exception
-
-            Dim startLine As Integer = startTag
-
-
-            startTag = 955
             Cursor.Current = System.Windows.Forms.Cursors.Default
-            startTag = 956
-            startTag = 957
 
             MsgBox(My.Resources.Resource1.msgfailurenewdocumentoprocessfile _
-            & vbNewLine & vbNewLine & My.Resources.Resource1.msgfailureline & " " & startLine & vbNewLine & Err.Description, MsgBoxStyle.Critical, mainModul.header)
+            & vbNewLine & vbNewLine & My.Resources.Resource1.msgfailureline & " " & lineNumber & vbNewLine & Err.Description, MsgBoxStyle.Critical, mainModul.header)
 
             Return True
         Finally
@@ -341,7 +318,7 @@ Friend Class Webservice_Excel
         Dim freigNummer As String = DoRIS.GetGUID
         Dim processGUID As String = DoRIS.GetGUID
         Dim winAktenzeichen As String = ""
-        Dim startTag As Integer
+        Dim lineNumber As Integer
 
 
         Try
@@ -366,15 +343,15 @@ Friend Class Webservice_Excel
                 Return True
 
             End If
-            startTag = 808
+            lineNumber = 808
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
-            startTag = 809
+            lineNumber = 809
             DoRIS.setUser(DoRISSettings.UserName)
 
-            startTag = 810
+            lineNumber = 810
             DoRIS.setPass(DoRISSettings.DecPwd)
-            startTag = 811
+            lineNumber = 811
             DoRIS.RootURL = DoRISSettings.Url
 
             'dokumenteigenschaft anlegen
@@ -386,10 +363,10 @@ Friend Class Webservice_Excel
                 shortName = activeDocument.Name
             End If
 
-            startTag = 918
+            lineNumber = 918
             docPHash.Add("DOKINH", shortName)
 
-            startTag = 940
+            lineNumber = 940
             docPHash.Add("GUID", processGUID)
 
 
@@ -401,7 +378,7 @@ Friend Class Webservice_Excel
             docPHash.Add("URHEBNAM", DoRISSettings.UserLongName)
 
             Try
-                startTag = 33
+                lineNumber = 33
                 If tmpFileName.Length > 0 Then
                     If System.IO.File.Exists(tmpFileName) Then
                         System.IO.File.Delete(tmpFileName)
@@ -410,13 +387,13 @@ Friend Class Webservice_Excel
             Catch ex As Exception
 
             End Try
-            startTag = 37
+            lineNumber = 37
             tmpFileName = System.IO.Path.GetTempPath & activeDocument.Name
             FileCopy(activeDocument.FullName, tmpFileName)
 
-            startTag = 949
+            lineNumber = 949
             result = DoRIS.addNewDocumentToProcessFileHidden(docPHash, tmpFileName)
-            startTag = 950
+            lineNumber = 950
             Cursor.Current = System.Windows.Forms.Cursors.Default
             ' A numeric reply from the hidden document upload is taken as the file number and
             ' handed to createNewProcessFile. An empty reply also continues, with winAktenzeichen
@@ -425,13 +402,12 @@ Friend Class Webservice_Excel
 
                 winAktenzeichen = result
                 result = ""
-                startTag = 951
+                lineNumber = 951
 
             Else
 
                 If Len(result) > 0 Then
-                    startTag = 952
-                    startTag = 953
+                    lineNumber = 953
                     MsgBox(My.Resources.Resource1.msgcheckconnection _
                            & vbNewLine & vbNewLine & My.Resources.Resource1.msgcheckconnectionerror _
                            & vbNewLine & result, MsgBoxStyle.Critical, mainModul.header)
@@ -443,7 +419,7 @@ Friend Class Webservice_Excel
             ' The wait cursor is set again for the second service call, because it was reset after
             ' the first one.
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            startTag = 847
+            lineNumber = 847
             'Faenger anlegen
             mailFHash.Add("AKTEINH", shortName)
 
@@ -458,7 +434,7 @@ Friend Class Webservice_Excel
             mailFHash.Add("URHEBAM", Now.ToString("dd.MM.yyyy"))
             mailFHash.Add("URHEBNAM", DoRISSettings.UserName)
             mailFHash.Add("ERFAM", Now.ToString("dd.MM.yyyy"))
-            startTag = 860
+            lineNumber = 860
             result = DoRIS.createNewProcessFile(mailFHash, freigNummer, processGUID, winAktenzeichen)
             Cursor.Current = System.Windows.Forms.Cursors.Default
             ' Here only a numeric reply counts as success. An empty or non-numeric reply is shown
@@ -477,17 +453,10 @@ Friend Class Webservice_Excel
 
             Return True
         Catch ex As Exception
-
-            Dim startLine As Integer = startTag
-
-
-            startTag = 955
             Cursor.Current = System.Windows.Forms.Cursors.Default
-            startTag = 956
-            startTag = 957
 
             MsgBox(My.Resources.Resource1.msgfailurecreatenewprocesswithdocument _
-            & vbNewLine & vbNewLine & My.Resources.Resource1.msgfailureline & " " & startLine & vbNewLine & Err.Description, MsgBoxStyle.Critical, mainModul.header)
+            & vbNewLine & vbNewLine & My.Resources.Resource1.msgfailureline & " " & lineNumber & vbNewLine & Err.Description, MsgBoxStyle.Critical, mainModul.header)
 
             Return True
         End Try

@@ -68,8 +68,8 @@ Class Webservice_PowerPoint
             End If
 28:         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-            Dim tmpFileNameToString As String = fileToDoRISFileString(activeDocument.FullName, "")
-            copyStringToClipboard(tmpFileNameToString)
+            Dim fileString As String = fileToDoRISFileString(activeDocument.FullName, "")
+            copyStringToClipboard(fileString)
 
 50:         System.Windows.Forms.Cursor.Current = Cursors.Default
             Return True
@@ -91,7 +91,7 @@ Class Webservice_PowerPoint
     ''' </summary>
     Friend Function newDocument(ByVal activeDocument As Microsoft.Office.Interop.PowerPoint.Presentation) As Boolean
 
-        Dim dokId As String
+        Dim dokTitel As String
         Dim dokValues As Hashtable
         Dim errline As Integer
         Dim ws As New WebService
@@ -143,17 +143,17 @@ Class Webservice_PowerPoint
             FileCopy(activeDocument.FullName, tmpFileName)
 
             Dim lpos As Integer
-            ' The document id is the file name without its last extension. For example,
+            ' The document title is the file name without its last extension. For example,
             ' "Plan.v2.pptx" gives "Plan.v2" and "Notes" stays "Notes".
             lpos = activeDocument.Name.LastIndexOf(".")
             If lpos > -1 Then
-                dokId = (activeDocument.Name.Substring(0, lpos))
+                dokTitel = (activeDocument.Name.Substring(0, lpos))
             Else
-                dokId = (activeDocument.Name)
+                dokTitel = (activeDocument.Name)
             End If
 45:         dokValues.Add("URHEBNAM", DoRISSettings.UserLongName)
             '  erstelle DokInh auf FileSystem    
-47:         dokValues.Add("DOKINH", dokId)
+47:         dokValues.Add("DOKINH", dokTitel)
             ' Hashtable.Add throws on a duplicate key, so each field name may appear only once per
             ' table.
             dokValues.Add("FREIANID", DoRISSettings.UserName)
@@ -187,7 +187,7 @@ Class Webservice_PowerPoint
     Friend Function newDocumentToProcessFile(ByVal activeDocument As Microsoft.Office.Interop.PowerPoint.Presentation, ByVal WFvalues As Hashtable) As Boolean
 
         Dim row As System.Windows.Forms.DataGridViewRow = Nothing
-        Dim dokId As String
+        Dim dokTitel As String
         Dim dokValues As Hashtable
         Dim errline As Integer
         Dim ws As New WebService
@@ -241,13 +241,13 @@ Class Webservice_PowerPoint
             Dim lpos As Integer
             lpos = activeDocument.Name.LastIndexOf(".")
             If lpos > -1 Then
-                dokId = (activeDocument.Name.Substring(0, lpos))
+                dokTitel = (activeDocument.Name.Substring(0, lpos))
             Else
-                dokId = (activeDocument.Name)
+                dokTitel = (activeDocument.Name)
             End If
 945:        dokValues.Add("URHEBNAM", DoRISSettings.UserLongName)
             '  erstelle DokInh auf FileSystem    
-947:        dokValues.Add("DOKINH", dokId)
+947:        dokValues.Add("DOKINH", dokTitel)
 949:        retString = ws.addNewDocumentToProcessFile(dokValues, tmpFileName, WFvalues)
 950:        System.Windows.Forms.Cursor.Current = Cursors.Default
 951:        If Len(retString) > 0 Then
@@ -276,10 +276,10 @@ Class Webservice_PowerPoint
 
         Dim ws As New WebService
         Dim dokValues As New Hashtable
-        Dim dokId, tmpID, aktenID, retString, processId As String
+        Dim dokTitel, dokGUID, docID, retString, processId As String
         processId = ws.GetGUID()
-        tmpID = ws.GetGUID()
-        aktenID = ""
+        dokGUID = ws.GetGUID()
+        docID = ""
         ''Only if new file create id and insert content into collection
         Try
             If activeDocument Is Nothing Then
@@ -314,12 +314,12 @@ Class Webservice_PowerPoint
             Dim lpos As Integer
             lpos = activeDocument.Name.LastIndexOf(".")
             If lpos > -1 Then
-                dokId = (activeDocument.Name.Substring(0, lpos))
+                dokTitel = (activeDocument.Name.Substring(0, lpos))
             Else
-                dokId = (activeDocument.Name)
+                dokTitel = (activeDocument.Name)
             End If
-918:        dokVal.Add("DOKINH", dokId)
-940:        dokVal.Add("GUID", tmpID)
+918:        dokVal.Add("DOKINH", dokTitel)
+940:        dokVal.Add("GUID", dokGUID)
             dokVal.Add("FREIANID", DoRISSettings.UserName)
             dokVal.Add("FREIANNA", DoRISSettings.UserLongName)
             dokVal.Add("FREIDID", processId)
@@ -342,10 +342,10 @@ Class Webservice_PowerPoint
 949:
             retString = ws.addNewDocumentToProcessFileHidden(dokVal, tmpFileName)
 950:        System.Windows.Forms.Cursor.Current = Cursors.Default
-            ' A numeric reply is taken as the file id. An empty reply is not an error: aktenID
-            ' stays "" and the process is still created.
+            ' A numeric reply is taken as the document number. An empty reply is not an error:
+            ' docID stays "" and the process is still created.
             If IsNumeric(retString) Then
-                aktenID = retString
+                docID = retString
                 retString = ""
 951:
             Else
@@ -360,7 +360,7 @@ Class Webservice_PowerPoint
             ' second call.
             System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-847:        dokValues.Add("AKTEINH", dokId)
+847:        dokValues.Add("AKTEINH", dokTitel)
             dokValues.Add("FREIANID", DoRISSettings.UserName)
             dokValues.Add("FREIANNA", DoRISSettings.UserLongName)
             dokValues.Add("FREIDID", processId)
@@ -372,13 +372,13 @@ Class Webservice_PowerPoint
             dokValues.Add("URHEBAM", Now.ToString("dd.MM.yyyy"))
             dokValues.Add("URHEBNAM", DoRISSettings.UserName)
             dokValues.Add("ERFAM", Now.ToString("dd.MM.yyyy"))
-860:        retString = ws.createNewProcessFile(dokValues, processId, tmpID, aktenID)
+860:        retString = ws.createNewProcessFile(dokValues, processId, dokGUID, docID)
 
             System.Windows.Forms.Cursor.Current = Cursors.Default
             ' Any non-numeric reply from createNewProcessFile is shown as information and counts
             ' as failure, even when it is empty.
             If IsNumeric(retString) Then
-                aktenID = retString
+                docID = retString
                 retString = ""
             Else
                 MsgBox(retString, MsgBoxStyle.Information, mainModul.header)

@@ -299,7 +299,7 @@ Class Webservice_Word
         Dim values As New Hashtable
         Dim FREIDID As String = WS.GetGUID() ' Process ID
         Dim DokGUID As String = WS.GetGUID() ' Dokument GUID
-        Dim processId As String = ""
+        Dim docID As String = ""
 
         Try
 
@@ -375,12 +375,12 @@ Class Webservice_Word
 
 950:        Cursor.Current = Cursors.Default
 
-            ' Only a numeric result is a process ID. An empty result leaves processId empty and
+            ' Only a numeric result is the document number. An empty result leaves docID empty and
             ' carries on, and any other text is treated as an error.
             If IsNumeric(result) = True Then
-                'if the result ist numeric than process file was created successfully
+                'if the result is numeric, the document was created successfully
 
-                processId = result
+                docID = result
                 result = ""
 951:
 
@@ -403,7 +403,7 @@ Class Webservice_Word
             values.Add("URHEBNAM", DoRISSettings.UserName)
             values.Add("ERFAM", Now.ToString("dd.MM.yyyy"))
 
-860:        result = WS.createNewProcessFile(values, FREIDID, DokGUID, processId)
+860:        result = WS.createNewProcessFile(values, FREIDID, DokGUID, docID)
 
             Cursor.Current = Cursors.Default
 
@@ -411,7 +411,7 @@ Class Webservice_Word
             ' method returns False.
             If IsNumeric(result) = True Then
                 'if the result ist numeric than process file was created successfully
-                processId = result
+                docID = result
                 result = ""
             Else
                 MsgBox(result, MsgBoxStyle.Information, header)

@@ -93,7 +93,7 @@ Public Class frmProxySettings
         handleCheckboxes()
     End Sub
 
-    Private Sub chekNetAuth_CheckedChanged(sender As Object, e As EventArgs) Handles chkProxyNetAuth.CheckedChanged
+    Private Sub chkProxyNetAuth_CheckedChanged(sender As Object, e As EventArgs) Handles chkProxyNetAuth.CheckedChanged
         handleCheckboxes()
     End Sub
 
