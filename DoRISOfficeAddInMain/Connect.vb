@@ -76,14 +76,13 @@ Module codedecode
         Dim cs As CryptoStream
 
         Dim byEncrypt() As Byte
-        Dim encoding As system.Text.encoding
+        Dim encoding As System.Text.Encoding
 
 
         ms = New System.IO.MemoryStream
 
         Dim des As New System.Security.Cryptography.DESCryptoServiceProvider()
 
-        ReDim byEncrypt(strText.Length)
         encoding = System.Text.Encoding.UTF8
 
         byEncrypt = System.Convert.FromBase64String(strText)
@@ -412,12 +411,6 @@ Public Class Connect_Excel
 
     Public Function getAddInVersion() As String Implements Connect_Interface.getAddInVersion
         Try
-
-
-
-            Dim AB As Version = My.Application.Info.Version
-            Dim v As String = AB.Major & "." & AB.Minor & "." & AB.Revision
-            AB = Nothing
             Return My.Application.Info.Version.ToString
         Catch ex As Exception
             Return ""

@@ -202,7 +202,6 @@ Friend Class Webservice_Excel
         Dim result As String
         Dim shortName As String
         Dim exPnt As Integer
-        Dim row As DataGridViewRow = Nothing
         Dim lineNumber As Integer
 
 
@@ -306,7 +305,6 @@ Friend Class Webservice_Excel
     End Function
     Friend Function createNewProcessWithDocument(ByVal activeDocument As Microsoft.Office.Interop.Excel.Workbook) As Boolean
         Dim DoRIS As New WebService
-        Dim docHash As New Hashtable
         Dim result As String
         Dim shortName As String
         Dim exPnt As Integer

@@ -201,9 +201,6 @@ Friend Class Webservice_Outlook
             htc.Add("FREIDID", DoRISSettings.UserName)
             htc.Add("FREIDNAM", DoRISSettings.UserLongName)
             htc.Add("ACCESS", DoRISSettings.UserName)
-            Try
-            Catch ex As Exception
-            End Try
 49:         rueckgabe = WSDoRISNewDocument.addNewDocumentBrowser(htc, tmpFileName)
 50:         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
 51:         If Len(rueckgabe) > 0 Then
@@ -287,10 +284,6 @@ Friend Class Webservice_Outlook
             htc.Add("FREIDID", DoRISSettings.UserName)
             htc.Add("FREIDNAM", DoRISSettings.UserLongName)
             htc.Add("ACCESS", DoRISSettings.UserName)
-            Try
-
-            Catch ex As Exception
-            End Try
 49:         rueckgabe = WSDoRISNewDocument.addNewDocumentBrowser(htc, tmpFileName)
 50:         Windows.Forms.Cursor.Current = Windows.Forms.Cursors.Default
 51:         If Len(rueckgabe) > 0 Then
@@ -317,8 +310,6 @@ Friend Class Webservice_Outlook
     ''' sender, title and date; the process-file data travels in WFvalues.
     ''' </summary>
     Friend Function newDocumentToProcessFile(ByVal MailItem As Outlook.MailItem, ByVal WFvalues As Hashtable) As Boolean
-        Dim aktrow As System.Windows.Forms.DataGridViewRow = Nothing
-
         Dim WSDoRISNewDocument As WebService = New WebService
         Dim htc As Hashtable = New Hashtable
         Dim rueckgabe As String
@@ -385,8 +376,6 @@ Friend Class Webservice_Outlook
     ''' extension, and sender and date come from the mail.
     ''' </summary>
     Friend Function newDocumentToProcessFile(ByVal MailItem As Outlook.MailItem, ByVal AttachmentItem As Outlook.Attachment, ByVal WFvalues As Hashtable) As Boolean
-        Dim aktrow As System.Windows.Forms.DataGridViewRow = Nothing
-
         Dim WSDoRISNewDocument As WebService = New WebService
         Dim htc As Hashtable = New Hashtable
         Dim rueckgabe As String

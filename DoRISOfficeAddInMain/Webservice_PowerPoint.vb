@@ -186,7 +186,6 @@ Class Webservice_PowerPoint
     ''' </summary>
     Friend Function newDocumentToProcessFile(ByVal activeDocument As Microsoft.Office.Interop.PowerPoint.Presentation, ByVal WFvalues As Hashtable) As Boolean
 
-        Dim row As System.Windows.Forms.DataGridViewRow = Nothing
         Dim dokTitel As String
         Dim dokValues As Hashtable
         Dim errline As Integer

@@ -196,10 +196,8 @@ Class Webservice_Word
     ''' Nothing, the method returns True without a message.
     ''' </summary>
     Friend Function newDocumentToProcessFile(ByVal activeDocument As Word.Document, ByVal WFvalues As Hashtable) As Boolean
-        'Objekt für die Zeile einer Datagridview
         Dim result As String
 
-        Dim row As DataGridViewRow = Nothing
         Dim WS As New WebService
         'holen der Eingabewerte
         Dim values As New Hashtable
